@@ -20,13 +20,13 @@ mysql "$(setting DBName)" < db/schema.sql
 
 dotnet build src/App.vbproj
 
-pkill -f fastcgi-mono-server4 || true
+pkill -f fastcgi-mono-server4 && sleep 1 || true
 MONO_IOMAP=all setsid nohup fastcgi-mono-server4 /applications=/:"$PWD/src" /socket=tcp:127.0.0.1:9000 > /tmp/inventory-fastcgi.log 2>&1 &
 [ -f /tmp/inventory-nginx.pid ] && nginx -p "$PWD/" -c deploy/nginx.conf -s stop && sleep 1
 nginx -p "$PWD/" -c deploy/nginx.conf 2>/tmp/inventory-nginx.log
 
 for i in $(seq 1 60); do
-    curl -s -o /dev/null --max-time 60 http://127.0.0.1:8080/SearchTranferOrRequestDocument.aspx && break
+    curl -sf -o /dev/null --max-time 60 http://127.0.0.1:8080/SearchTranferOrRequestDocument.aspx && break
     sleep 1
 done
 echo "Serving http://127.0.0.1:8080/SearchTranferOrRequestDocument.aspx"
