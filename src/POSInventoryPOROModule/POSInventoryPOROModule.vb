@@ -150,7 +150,7 @@ Namespace POSInventoryPOROModule
                                   "d.InventoryID, IFNULL(fi.ProductLevelName, ''), d.ToInventoryID, IFNULL(ti.ProductLevelName, ''), d.DocumentNote FROM document d " & _
                                   "LEFT JOIN productlevel fi ON fi.ProductLevelID = d.InventoryID LEFT JOIN productlevel ti ON ti.ProductLevelID = d.ToInventoryID " & _
                                   "LEFT JOIN document t ON t.DocumentID = d.RefDocumentID AND t.ShopID = d.RefDocumentShopID " & _
-                                  "WHERE " & DateFilter(cmd, If(delivery, "d.DeliveryDate", "d.DocumentDate"), startDate, endDate, delivery And includeNoDelivery) & _
+                                  "WHERE " & DateFilter(cmd, If(delivery, "d.DeliveryDate", "d.DocumentDate"), startDate, endDate, delivery AndAlso includeNoDelivery) & _
                                   InList(cmd, "d.DocumentTypeID", documentTypeIDs, Nothing) & InList(cmd, "d.DocumentStatus", statusIDs, "-1") & _
                                   InList(cmd, "d.InventoryID", fromInvIDList, "0") & InList(cmd, "d.ToInventoryID", toInvIDList, "-1") & condition & _
                                   " ORDER BY d.DocumentDate, d.DocumentNumber"
