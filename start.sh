@@ -20,8 +20,9 @@ mysql "$(setting DBName)" < db/schema.sql
 
 dotnet build src/App.vbproj
 
-pkill -f fastcgi-mono-server4 && sleep 1 || true
+[ -f /tmp/inventory-fastcgi.pid ] && kill "$(cat /tmp/inventory-fastcgi.pid)" && sleep 1
 MONO_IOMAP=all setsid nohup fastcgi-mono-server4 /applications=/:"$PWD/src" /socket=tcp:127.0.0.1:9000 > /tmp/inventory-fastcgi.log 2>&1 &
+echo $! > /tmp/inventory-fastcgi.pid
 [ -f /tmp/inventory-nginx.pid ] && nginx -p "$PWD/" -c deploy/nginx.conf -s stop && sleep 1
 nginx -p "$PWD/" -c deploy/nginx.conf 2>/tmp/inventory-nginx.log
 
