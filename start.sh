@@ -20,7 +20,7 @@ mysql "$(setting DBName)" < db/schema.sql
 
 dotnet build src/App.vbproj
 
-[ -f /tmp/inventory-fastcgi.pid ] && kill "$(cat /tmp/inventory-fastcgi.pid)" && sleep 1
+[ -f /tmp/inventory-fastcgi.pid ] && pkill -F /tmp/inventory-fastcgi.pid -f "fastcgi-mono-server4.* /socket=tcp:127.0.0.1:9000$" && sleep 1
 MONO_IOMAP=all setsid nohup fastcgi-mono-server4 /applications=/:"$PWD/src" /socket=tcp:127.0.0.1:9000 > /tmp/inventory-fastcgi.log 2>&1 &
 echo $! > /tmp/inventory-fastcgi.pid
 [ -f /tmp/inventory-nginx.pid ] && nginx -p "$PWD/" -c deploy/nginx.conf -s stop && sleep 1
