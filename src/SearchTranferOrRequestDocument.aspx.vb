@@ -66,7 +66,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         If Not Request.QueryString("headHQOrBranch") Is Nothing Then
             headHQOrBranch = CInt(Request.QueryString("headHQOrBranch"))
         End If
-        requestFormID = Request.QueryString("requestFormID")
+        requestFormID = HttpUtility.UrlEncode(Request.QueryString("requestFormID"))
         If Not Request.QueryString("LangID") Is Nothing Then
             langID = CInt(Request.QueryString("LangID"))
         End If
@@ -477,32 +477,32 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                               idx & """ class=""chks_12"" name=""chk"" value=""" & _
                         objData(idx).DocumentID & "-" & objData(idx).DocumentShopID & """></td>")
                     sb.Append("<td> " & _
-                              objData(idx).DocumentNumber & " </td>")
+                              HttpUtility.HtmlEncode(objData(idx).DocumentNumber) & " </td>")
                 Else
-                    sb.Append("<td><a href=""#"" onclick=""javascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(pms_Urls_confirm & _
+                    sb.Append("<td><a href=""#"" onclick=""javascript:window.parent.opener.document.location.href='" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(pms_Urls_confirm & _
                               "&DocumentID=" & objData(idx).DocumentID & "&DocumentShopID=" & _
                               objData(idx).DocumentShopID & "&OldDocumentID=" & Request.QueryString("DocumentID") & "&OldDocumentShopID=" & _
-                              Request.QueryString("DocumentShopID") & "&DocumentStatus=" & objData(idx).DocumentStatus & "&RefDocumentShopID=" & objData(idx).DocumentInventoryID & "&invID=" & objData(idx).DocumentToInventoryID) & "';window.close();"">" & _
-                              objData(idx).DocumentNumber & "</a></td>")
+                              Request.QueryString("DocumentShopID") & "&DocumentStatus=" & objData(idx).DocumentStatus & "&RefDocumentShopID=" & objData(idx).DocumentInventoryID & "&invID=" & objData(idx).DocumentToInventoryID)) & "';window.close();"">" & _
+                              HttpUtility.HtmlEncode(objData(idx).DocumentNumber) & "</a></td>")
 
                 End If
                 If Request.QueryString("Action") = ActionForm.SearchRecieveFromTranferDocument Then
-                    sb.Append("<td>" & objData(idx).DocumentRefNumber & "</td>")
+                    sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).DocumentRefNumber) & "</td>")
                 End If
 
                 sb.Append("<td>" & objData(idx).DocumentDate & "</td>")
                 If Request.QueryString("Action") = ActionForm.LoadForCreateDocument Or Request.QueryString("Action") = ActionForm.SearchRequestForAddtoBatch Then
                     sb.Append("<td>" & ShowStatusName(objData(idx).DocumentStatus, ActionSearchForm.SearchDocumentForCreateROPO) & "</td>")
-                    sb.Append("<td>" & objData(idx).DocumentInvetoryName & "</td>")
+                    sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).DocumentInvetoryName) & "</td>")
                 ElseIf Request.QueryString("Action") = ActionForm.SearchTranferDocumentForCreateDocument Then
                     sb.Append("<td>" & ShowStatusName(objData(idx).DocumentStatus, ActionSearchForm.SearchDocumentForCreateROPO) & "</td>")
-                    sb.Append("<td>" & objData(idx).DocumentInvetoryName & "</td>")
+                    sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).DocumentInvetoryName) & "</td>")
                 Else
                     sb.Append("<td>" & ShowStatusName(objData(idx).DocumentStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
-                    sb.Append("<td>" & objData(idx).DocumentToInventoryName & "</td>")
+                    sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).DocumentToInventoryName) & "</td>")
                 End If
 
-                sb.Append("<td>" & objData(idx).DocumentNote & "</td>")
+                sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).DocumentNote) & "</td>")
                 sb.Append("</tr>")
             Next
         End If
@@ -621,15 +621,15 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                     v = False
                 End If
                 sb.Append("<td style=""text-align:center;"">" & CStr(idx + 1) & "</td>")
-                sb.Append("<td><a href=""#"" onclick=""avascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(pms_Urls_confirm & _
+                sb.Append("<td><a href=""#"" onclick=""avascript:window.parent.opener.document.location.href='" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(pms_Urls_confirm & _
                               "&DocumentID=" & objData(idx).DocumentBatchID & "&DocumentShopID=" & _
                               objData(idx).DocumentShopID & "&OldDocumentID=" & Request.QueryString("DocumentID") & "&OldDocumentShopID=" & _
-                              Request.QueryString("DocumentShopID") & "&DocumentStatus=" & objData(idx).BatchStatus & "&RefDocumentShopID=" & objData(idx).DocumentRefShopID) & "';window.close();"">" & _
-                              objData(idx).BatchNumber & "</a></td>")
+                              Request.QueryString("DocumentShopID") & "&DocumentStatus=" & objData(idx).BatchStatus & "&RefDocumentShopID=" & objData(idx).DocumentRefShopID)) & "';window.close();"">" & _
+                              HttpUtility.HtmlEncode(objData(idx).BatchNumber) & "</a></td>")
 
                 sb.Append("<td>" & CStr(objData(idx).BatchDate) & "</td>")
                 sb.Append("<td>" & ShowStatusName(objData(idx).BatchStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
-                sb.Append("<td>" & objData(idx).BatchNote & "</td>")
+                sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).BatchNote) & "</td>")
                 sb.Append("</tr>")
             Next
         End If
@@ -765,14 +765,14 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                     objData(idx).DocumentBatchID & "-" & objData(idx).DocumentShopID & """></td>")
 
                 sb.Append("<td>" & _
-                          objData(idx).BatchNumber & "</a></td>")
+                          HttpUtility.HtmlEncode(objData(idx).BatchNumber) & "</a></td>")
 
 
                 sb.Append("<td>" & CStr(objData(idx).BatchDate) & "</td>")
 
                 sb.Append("<td>" & ShowStatusName(objData(idx).BatchStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
 
-                sb.Append("<td>" & objData(idx).BatchNote & "</td>")
+                sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).BatchNote) & "</td>")
                 sb.Append("</tr>")
             Next
         End If

@@ -32,7 +32,7 @@ Public Class BatchTests
         Assert.Equal(New String() {"B-001"}, page.Numbers())
         Assert.Contains("RequestAndPrepareBatch.aspx?Action=2&", page.Results())
         Assert.Contains("&DocumentID=1&DocumentShopID=1&", page.Results())
-        Assert.Contains(">B-001</a></td><td>" & CStr(Date.Today.AddDays(-1)) & "</td><td>Working</td><td>batch one</td>", page.Results())
+        Assert.Contains(">B-001</a></td><td>" & CStr(Date.Today.AddDays(-1)) & "</td><td>Working</td><td>batch &lt;i&gt;one&lt;/i&gt;</td>", page.Results())
         page.PostBack("btnSearchDocument", "ddlDocumentStatus=-1")
         Assert.Equal(New String() {"B-001", "B-002"}, page.Numbers())
     End Sub

@@ -82,7 +82,7 @@ Public Class Browser
     End Function
 
     Public Function Results() As String
-        Return Regex.Match(Html, "<div id=""responseText"">(.*?)</table>", RegexOptions.Singleline).Groups(1).Value.Replace("\u0026", "&")
+        Return Regex.Match(Html, "<div id=""responseText"">(.*?)</table>", RegexOptions.Singleline).Groups(1).Value.Replace("\u0026", "&").Replace("&amp;", "&")
     End Function
 
     ' Runs a statement in the page's database, as the site's user.

@@ -10,7 +10,7 @@ Public Class SearchTests
         Assert.Equal(New String() {"-1:Select All", "11:Branch North", "12:Branch South"}, page.Options("ddlToInv"))
         Assert.Equal("1", page.Selected("ddlDocumentStatus"))
         Assert.Equal(New String() {"T-001", "T-002"}, page.Numbers())
-        Assert.Contains(">T-001</a></td><td>" & CStr(Date.Today.AddDays(-1)) & "</td><td>Working</td><td>Branch North</td><td>first transfer</td>", page.Results())
+        Assert.Contains(">T-001</a></td><td>" & CStr(Date.Today.AddDays(-1)) & "</td><td>Working</td><td>Branch North</td><td>first &lt;b&gt;transfer&lt;/b&gt;</td>", page.Results())
     End Sub
 
     <Fact>
@@ -97,6 +97,11 @@ Public Class SearchTests
                         "&DocumentID=1&DocumentShopID=1&OldDocumentID=7&OldDocumentShopID=1&DocumentStatus=1&RefDocumentShopID=10&invID=11';window.close();", page.Results())
         page.PostBack("btnBack")
         Assert.EndsWith("TransferDocument.aspx?Action=1&LangID=1&StaffID=2&StaffRoleID=2&headHQOrBranch=0&DocumentTypeID=3&TranferDocumentTypeID=0&InvenID=10&DocumentID=7&DocumentShopID=1", page.Location)
+        ' A quote in the caller's values stays inside the link's onclick, and the calling form's name stays a page of this site.
+        page = New Browser().Open(Transfers.Replace("TransferDocument", "https:evil.example") & "&DocumentID=7""x&DocumentShopID=1")
+        Assert.Contains("&OldDocumentID=7\""x&OldDocumentShopID=1&", Net.WebUtility.HtmlDecode(Text.RegularExpressions.Regex.Match(page.Results(), "onclick=""([^""]*)""").Groups(1).Value))
+        page.PostBack("btnBack")
+        Assert.Equal("127.0.0.1", New Uri(New Uri(Browser.Site), page.Location).Host)
     End Sub
 
     <Fact>

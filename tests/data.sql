@@ -23,7 +23,7 @@ INSERT INTO inventoryview VALUES (1, 10, 1), (2, 11, 10), (2, 12, 10), (2, 13, 1
 
 SET @day = CURDATE() - INTERVAL 1 DAY, @old = CURDATE() - INTERVAL 4 MONTH, @later = CURDATE() + INTERVAL 2 MONTH;
 INSERT INTO document VALUES
-    (1, 1, 3, 'T-001', @day, NULL, 1, 10, 11, 'first transfer', NULL, NULL),
+    (1, 1, 3, 'T-001', @day, NULL, 1, 10, 11, 'first <b>transfer</b>', NULL, NULL),
     (2, 1, 3, 'T-002', @day, NULL, 1, 10, 12, '', NULL, NULL),
     (3, 1, 3, 'T-003', @day, NULL, 2, 10, 11, '', NULL, NULL),
     (4, 1, 3, 'T-004', @old, NULL, 1, 10, 11, '', NULL, NULL),
@@ -46,7 +46,7 @@ INSERT INTO document VALUES
 INSERT INTO document (DocumentID, ShopID, DocumentTypeID, DocumentNumber, DocumentDate, DocumentStatus, InventoryID, ToInventoryID)
     SELECT 1000 + seq, 1, 6, CONCAT('P-', LPAD(seq, 3, '0')), @day, 1, 20, 21 FROM seq_1_to_501;
 INSERT INTO documentbatch VALUES
-    (1, 1, 2, 'B-001', @day, 1, 10, 'batch one'),
+    (1, 1, 2, 'B-001', @day, 1, 10, 'batch <i>one</i>'),
     (2, 1, 2, 'B-002', @day, 2, 10, ''),
     (3, 1, 2, 'B-003', @day, 4, 11, ''),
     (4, 1, 2, 'B-004', @old, 1, 10, ''),
