@@ -1189,8 +1189,6 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             tmpDocShopID = CInt(objParam(1))
             If Not objInv.RequestPrepareBatch_AddDocumentDataInToBatch(tmpDocID, tmpDocShopID, docData, resultText) Then
                 result = False
-            Else
-                result = True
             End If
         Next
         Return result

@@ -24,6 +24,10 @@ Public Class BatchTests
         page.PostBack("DoAddRequestDocumentToBatch", "chk=24-1")
         Assert.Null(page.Location)
         Assert.Equal("Document 24 of shop 1 is in a batch already.", page.Text("msgResponse"))
+        ' A later request that is added does not hide the refusal.
+        page.PostBack("DoAddRequestDocumentToBatch", "chk=24-1", "chk=28-1")
+        Assert.Null(page.Location)
+        Assert.Equal("Document 24 of shop 1 is in a batch already.", page.Text("msgResponse"))
     End Sub
 
     <Fact>

@@ -42,6 +42,7 @@ INSERT INTO document VALUES
     (25, 1, 2, 'R-005', @day, NULL, 2, 11, 10, '', NULL, NULL),
     (26, 1, 2, 'R-006', @day, NULL, 2, 11, 10, '', NULL, NULL),
     (27, 1, 2, 'R-007', @day, NULL, 2, 11, 10, '', NULL, NULL),
+    (28, 1, 2, 'R-008', @day, NULL, 2, 13, 10, '', NULL, NULL),
     (31, 1, 1, 'S-001', @day, NULL, 1, 10, 1, '', NULL, NULL);
 INSERT INTO document (DocumentID, ShopID, DocumentTypeID, DocumentNumber, DocumentDate, DocumentStatus, InventoryID, ToInventoryID)
     SELECT 1000 + seq, 1, 6, CONCAT('P-', LPAD(seq, 3, '0')), @day, 1, 20, 21 FROM seq_1_to_501;
