@@ -264,17 +264,21 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         End If
 
         If Not Request.Form("ddlDisplay") Is Nothing AndAlso IsNumeric(Request.Form("ddlDisplay")) Then
-            Dim args(2) As String
-            If RdoDocs_DdlYear.SelectedValue > -1 And RdoDocs_DdlMonth.SelectedValue > -1 And RdoDocs_DdlDay.SelectedValue > -1 And RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1 Then
-                Dim startDate As New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
-                Dim endDate As New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), CInt(RdoDoce_DdlDay.SelectedValue))
+            Try
+                Dim args(2) As String
+                If RdoDocs_DdlYear.SelectedValue > -1 And RdoDocs_DdlMonth.SelectedValue > -1 And RdoDocs_DdlDay.SelectedValue > -1 And RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1 Then
+                    Dim startDate As New DateTime(CInt(RdoDocs_DdlYear.SelectedValue), CInt(RdoDocs_DdlMonth.SelectedValue), CInt(RdoDocs_DdlDay.SelectedValue))
+                    Dim endDate As New DateTime(CInt(RdoDoce_DdlYear.SelectedValue), CInt(RdoDoce_DdlMonth.SelectedValue), CInt(RdoDoce_DdlDay.SelectedValue))
 
-                SearchDocument(documentTypeID, _
-                       CInt(ddlDocumentStatus.SelectedValue), _
-                       CInt(ddlInv.SelectedValue), _
-                       ddlToInv.SelectedValue, _
-                                startDate, endDate)
-            End If
+                    SearchDocument(documentTypeID, _
+                           CInt(ddlDocumentStatus.SelectedValue), _
+                           CInt(ddlInv.SelectedValue), _
+                           ddlToInv.SelectedValue, _
+                                    startDate, endDate)
+                End If
+            Catch ex As Exception
+                msgResponse.Text = ex.Message
+            End Try
         End If
     End Sub
 #Region "Language"
@@ -1257,7 +1261,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                        startDate, endDate)
             End If
         Catch ex As Exception
-
+            msgResponse.Text = ex.Message
         End Try
 
     End Sub

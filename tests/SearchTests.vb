@@ -20,6 +20,9 @@ Public Class SearchTests
         Assert.Empty(page.Numbers())
         page.PostBack("btnSearchDocument", "ddlDocumentStatus=2", "ddlToInv=11")
         Assert.Equal(New String() {"T-003", "T-007"}, page.Numbers())
+        ' A day that the month lacks: the search says so, in place of an error page.
+        page.PostBack("btnSearchDocument", "RdoDoce_DdlDay=30", "RdoDoce_DdlMonth=2")
+        Assert.Contains("un-representable DateTime", page.Text("msgResponse"))
     End Sub
 
     <Fact>
