@@ -57,7 +57,7 @@
         <button id="DoPrintDocTransfer" runat="server" type="button">Print</button>
         <button id="DoCloseWindow" runat="server" type="button">Close</button>
         <asp:HiddenField ID="hddCloseBrowser" runat="server" />
-        <asp:Label ID="msgResponse" runat="server" ForeColor="Red" />
+        <asp:Label ID="msgResponse" runat="server" ForeColor="Red" EnableViewState="false" />
     </form>
     <script type="text/javascript">
         // The header check box of the results checks or clears every row's check box.

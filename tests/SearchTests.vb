@@ -23,6 +23,8 @@ Public Class SearchTests
         ' A day that the month lacks: the search says so, in place of an error page.
         page.PostBack("btnSearchDocument", "RdoDoce_DdlDay=30", "RdoDoce_DdlMonth=2")
         Assert.Contains("un-representable DateTime", page.Text("msgResponse"))
+        page.PostBack("btnSearchDocument", "RdoDoce_DdlDay=31", "RdoDoce_DdlMonth=12")
+        Assert.Equal("", page.Text("msgResponse"))
     End Sub
 
     <Fact>
