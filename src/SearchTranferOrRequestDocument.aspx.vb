@@ -200,7 +200,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             If Not Session("RdoDocs_DdlDay") Is Nothing Then
                 RdoDocs_DdlDay.SelectedValue = CStr(Session("RdoDocs_DdlDay"))
             Else
-                RdoDocs_DdlDay.SelectedValue = CStr(1)
+                RdoDocs_DdlDay.SelectedValue = "1"
             End If
 
             ShowDueDay()
@@ -232,13 +232,13 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             If Not Request.QueryString("Action") Is Nothing Then
                 If Request.QueryString("Action") = ActionForm.LoadForCreateDocument Or Request.QueryString("Action") = ActionForm.SearchRequestForAddtoBatch Or Request.QueryString("Action") = ActionForm.SearchTranferDocumentForCreateDocument Then
                     ShowDocumentStatus(ActionSearchForm.SearchDocumentForCreateROPO)
-                    ddlDocumentStatus.SelectedValue = CStr(2)
+                    ddlDocumentStatus.SelectedValue = "2"
                 Else
                     ShowDocumentStatus(ActionSearchForm.SearchDocumentNormal)
                     If Not Session("docStatus") Is Nothing Then
                         ddlDocumentStatus.SelectedValue = CStr(Session("docStatus"))
                     Else
-                        ddlDocumentStatus.SelectedValue = CStr(1)
+                        ddlDocumentStatus.SelectedValue = "1"
                     End If
                 End If
             Else
@@ -246,7 +246,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                 If Not Session("docStatus") Is Nothing Then
                     ddlDocumentStatus.SelectedValue = CStr(Session("docStatus"))
                 Else
-                    ddlDocumentStatus.SelectedValue = CStr(1)
+                    ddlDocumentStatus.SelectedValue = "1"
                 End If
             End If
 
@@ -516,7 +516,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         sb.Append("<td colspan=""7"">")
         sb.Append("<div class=""pagination"">")
         sb.Append("<span>View  " & _
-                      CStr(beginRow + 1) & "-" & CStr(lastRow + 1) & " of " & Format(CDbl(TotalRecord), "#,##0") & "</span>  ")
+                      CStr(beginRow + 1) & "-" & CStr(lastRow + 1) & " of " & Format(TotalRecord, "#,##0") & "</span>  ")
 
         sb.Append("<span>  Page</span>")
         sb.Append("<select name=""ddlDisplay"" id=""ddlDisplay"" style=""width:50px;"" onchange=""submit()"">")
@@ -631,7 +631,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                               Request.QueryString("DocumentShopID") & "&DocumentStatus=" & objData(idx).BatchStatus & "&RefDocumentShopID=" & objData(idx).DocumentRefShopID)) & "';window.close();"">" & _
                               HttpUtility.HtmlEncode(objData(idx).BatchNumber) & "</a></td>")
 
-                sb.Append("<td>" & CStr(objData(idx).BatchDate) & "</td>")
+                sb.Append("<td>" & objData(idx).BatchDate & "</td>")
                 sb.Append("<td>" & ShowStatusName(objData(idx).BatchStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
                 sb.Append("<td>" & HttpUtility.HtmlEncode(objData(idx).BatchNote) & "</td>")
                 sb.Append("</tr>")
@@ -643,7 +643,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         sb.Append("<td colspan=""5"">")
         sb.Append("<div class=""pagination"">")
         sb.Append("<span>View  " & _
-                      CStr(beginRow + 1) & "-" & CStr(lastRow + 1) & " of " & Format(CDbl(TotalRecord), "#,##0") & "</span>  ")
+                      CStr(beginRow + 1) & "-" & CStr(lastRow + 1) & " of " & Format(TotalRecord, "#,##0") & "</span>  ")
 
         sb.Append("<span>  Page</span>")
         sb.Append("<select name=""ddlDisplay"" id=""ddlDisplay"" style=""width:50px;"" onchange=""submit()"">")
@@ -772,7 +772,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
                           HttpUtility.HtmlEncode(objData(idx).BatchNumber) & "</a></td>")
 
 
-                sb.Append("<td>" & CStr(objData(idx).BatchDate) & "</td>")
+                sb.Append("<td>" & objData(idx).BatchDate & "</td>")
 
                 sb.Append("<td>" & ShowStatusName(objData(idx).BatchStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
 
@@ -786,7 +786,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         sb.Append("<td colspan=""7"">")
         sb.Append("<div class=""pagination"">")
         sb.Append("<span>View  " & _
-                      CStr(beginRow + 1) & "-" & CStr(lastRow + 1) & " of " & Format(CDbl(TotalRecord), "#,##0") & "</span>  ")
+                      CStr(beginRow + 1) & "-" & CStr(lastRow + 1) & " of " & Format(TotalRecord, "#,##0") & "</span>  ")
 
         sb.Append("<span>  Page</span>")
         sb.Append("<select name=""ddlDisplay"" id=""ddlDisplay"" style=""width:50px;"" onchange=""submit()"">")
@@ -940,7 +940,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         End If
 
         ddlInv.Items.Insert(0, "Select All:")
-        ddlInv.Items(0).Value = CStr(0)
+        ddlInv.Items(0).Value = "0"
         If ddlInv.Items.Count > 0 Then
             ddlInv.SelectedValue = Request.QueryString("InvenID")
         End If
@@ -976,7 +976,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             End If
         End If
         ddlToInv.Items.Insert(0, "Selete:")
-        ddlToInv.Items(0).Value = CStr(-1)
+        ddlToInv.Items(0).Value = "-1"
     End Sub
 
     Sub ToShopInfo(ByVal selShop As Integer, ByVal fromInvID As String)
@@ -1029,7 +1029,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             End If
         End If
         ddlToInv.Items.Insert(0, "Select All")
-        ddlToInv.Items(0).Value = CStr(-1)
+        ddlToInv.Items(0).Value = "-1"
     End Sub
 
     Sub SearchDocument(ByVal documentTypeID As Integer, _
@@ -1175,7 +1175,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         Session("RdoDoce_DdlMonth") = RdoDoce_DdlMonth.SelectedValue
         Session("RdoDoce_DdlYear") = RdoDoce_DdlYear.SelectedValue
         If Request.QueryString("Action") = ActionForm.LoadForCreateDocument Or Request.QueryString("Action") = ActionForm.SearchRequestForAddtoBatch Or Request.QueryString("Action") = ActionForm.SearchTranferDocumentForCreateDocument Then
-            Session("docStatus") = CInt(1)
+            Session("docStatus") = 1
         Else
             Session("docStatus") = ddlDocumentStatus.SelectedValue
         End If
