@@ -122,7 +122,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         docData = New Document_Data
         docBatchData = New RequestAndPrepareBatch_Data
         If Request.QueryString("RequestFormID") = "PackingManagement" Then
-            hddCloseBrowser.Value = "'" & HttpUtility.JavaScriptStringEncode(requestFormID & ".aspx?Action=2&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID") & _
+            hddCloseBrowser.Value = "'" & HttpUtility.JavaScriptStringEncode(requestFormID & ".aspx?Action=" & CType(ActionForm.LoadNewDocument, Integer) & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID") & _
                          "&OldDocumentID=" & Request.QueryString("DocumentID") & "&OldDocumentShopID=" & Request.QueryString("DocumentShopID") & pms_url) & "';window.close();"
         Else
             hddCloseBrowser.Value = ""
@@ -425,7 +425,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         Dim ClassName As String = ""
         Dim IntTotal As Integer = 0
         DoCloseWindow.Attributes("onclick") = "javascript:window.parent.opener.document.location.href='" & HttpUtility.JavaScriptStringEncode(requestFormID & _
-            ".aspx?Action=2&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID") & "&OldDocumentID=" & _
+            ".aspx?Action=" & CType(ActionForm.LoadNewDocument, Integer) & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID") & "&OldDocumentID=" & _
             Request.QueryString("DocumentID") & "&OldDocumentShopID=" & Request.QueryString("DocumentShopID") & pms_url) & "';window.close();"
 
         If Request.QueryString("Action") = ActionForm.SearchRecieveFromTranferDocument Then
