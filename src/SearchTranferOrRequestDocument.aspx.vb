@@ -132,17 +132,17 @@ Partial Class Inventory_SearchTranferOrRequestDocument
         ' Set objInv to check  On-line mode on the branch (online with Head HQ or not)
 
         If requestFormID = "RequestDocument" And headHQOrBranch = 1 Then
-            Dim IPConnectioList As New List(Of IPConnection_Data)
+            Dim IPConnectionList As New List(Of IPConnection_Data)
             Dim wOnlineMode As Integer = 0
             'Set Call Center IPConnection (HQId= 1)
-            IPConnectioList = Shops.GetIPConnection(objDB, objCnn, 1, msg)
+            IPConnectionList = Shops.GetIPConnection(objDB, objCnn, 1, msg)
 
             'Check On_line mode for branch
             wOnlineMode = Documents.CheckRequestOnlineMode(objDB, objCnn, 17)
 
             If wOnlineMode = 1 Then
-                DBName = IPConnectioList(0).DatabaseName
-                IPServer = IPConnectioList(0).IPConnection
+                DBName = IPConnectionList(0).DatabaseName
+                IPServer = IPConnectionList(0).IPConnection
             Else
                 DBName = ConfigurationSettings.AppSettings("DBName")
                 IPServer = ConfigurationSettings.AppSettings("DBServer")
@@ -1180,7 +1180,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             Session("docStatus") = ddlDocumentStatus.SelectedValue
         End If
     End Sub
-    Function AddRequestDocumentToBatch(ByVal docData As RequestAndPrepareBatch_Data, ByVal docParam() As String, ByRef resultText As String) As Boolean
+    Function AddRequestDocumentToBatch(ByVal batchData As RequestAndPrepareBatch_Data, ByVal docParam() As String, ByRef resultText As String) As Boolean
         Dim result As Boolean = True
         Dim objParam() As String
         Dim tmpString As String
@@ -1191,7 +1191,7 @@ Partial Class Inventory_SearchTranferOrRequestDocument
             objParam = tmpString.Split("-")
             tmpDocID = CInt(objParam(0))
             tmpDocShopID = CInt(objParam(1))
-            If Not objInv.RequestPrepareBatch_AddDocumentDataInToBatch(tmpDocID, tmpDocShopID, docData, resultText) Then
+            If Not objInv.RequestPrepareBatch_AddDocumentDataInToBatch(tmpDocID, tmpDocShopID, batchData, resultText) Then
                 result = False
             End If
         Next
@@ -1222,19 +1222,19 @@ Partial Class Inventory_SearchTranferOrRequestDocument
 
     Function ShowStatusName(ByVal statusID As Integer, ByVal action As ActionSearchForm) As String
         Dim result As String = ""
-        Dim listStatusbject As List(Of ListItem_Data)
+        Dim listStatusObject As List(Of ListItem_Data)
 
         Select Case action
             Case ActionSearchForm.SearchDocumentForCreateROPO
-                listStatusbject = Documents.Status(langID, 1)
+                listStatusObject = Documents.Status(langID, 1)
             Case ActionSearchForm.SearchDocumentNormal
-                listStatusbject = Documents.Status(langID)
+                listStatusObject = Documents.Status(langID)
         End Select
 
-        If listStatusbject.Count > 0 Then
-            For index = 0 To listStatusbject.Count - 1
-                If listStatusbject(index).Value = statusID Then
-                    result = listStatusbject(index).Text
+        If listStatusObject.Count > 0 Then
+            For index = 0 To listStatusObject.Count - 1
+                If listStatusObject(index).Value = statusID Then
+                    result = listStatusObject(index).Text
                 End If
             Next
         End If
